@@ -61,6 +61,10 @@ Public Class frmMain
         createSwitch()
         Log.logTitle("Connect USB")
         frmConnectRemoteCtrl.ShowDialog()
+        ' Mono leaves the other forms disabled when a modal dialog ends by hiding itself.
+        For Each openForm As Form In Application.OpenForms
+            openForm.Enabled = True
+        Next
         ' Status 2 means connected. Any other value leaves the panel offline until a device change
         ' in WndProc connects it.
         If frmConnectRemoteCtrl.status = 2 Then
