@@ -396,15 +396,15 @@ Public Class frmMain
 
         'Read dati dalla scheda
         For Each row As PictureBox In switchArray
-            ' In this frame the polarity is reversed: "1" confirms OFF and "0" confirms ON.
+            ' As in initSwitchStatus, "0" confirms OFF and "1" confirms ON.
             If row.Tag = "OFF" Then
-                If buffer(idx) = &H31 Then
+                If buffer(idx) = &H30 Then
                     row.Image = My.Resources.Switch_OFF_Red
                 Else
                     row.Image = My.Resources.Switch_OFF_Yellow
                 End If
             Else
-                If buffer(idx) = &H30 Then
+                If buffer(idx) = &H31 Then
                     row.Image = My.Resources.Switch_ON_Green
                 Else
                     row.Image = My.Resources.Switch_ON_Yellow

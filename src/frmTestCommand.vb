@@ -101,6 +101,9 @@ Public Class frmTestCommand
 
     Private Sub btnConnect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnConnect.Click
 
+        frmConnectRemoteCtrl.tryToConnect()
+        updateStatus()
+
     End Sub
 
 End Class
