@@ -139,6 +139,10 @@ Public Class ProgramTests
 
                   Raise(window.chbMsgAlive, "OnClick")
                   Assert.Equal("False", Stored("Main", "DebugAliveMsg"))
+
+                  window.Location = New Point(300, 20)
+                  window.Close()
+                  Assert.Equal(300, Stored("Main", "DebugPosX"))
               End Sub)
     End Sub
 
