@@ -4,7 +4,7 @@
 ''' </summary>
 Public Class BoardTests
 
-    Private Shared Sub StartOnLine(ByVal board As Board)
+    Private Shared Sub StartOnLine()
         ClearRegistry()
         Forms.frmMain.Show()
         Assert.Equal("On Line", Forms.frmMain.tssOnLine.Text)
@@ -14,7 +14,7 @@ Public Class BoardTests
     Sub StartFindsTheBoardAndGoesOnLine()
         Using board As New Board
             RunUi(Sub()
-                      StartOnLine(board)
+                      StartOnLine()
                       Assert.Equal("RCtrl unit found.", Forms.frmConnectRemoteCtrl.lblMessage.Text)
                       Assert.Equal(1, board.Count(":99 "))
                       Assert.Equal(1, board.Count(":95 "))
@@ -27,7 +27,7 @@ Public Class BoardTests
     Sub StatusFramesPaintConfirmedSwitchesRed()
         Using board As New Board
             RunUi(Sub()
-                      StartOnLine(board)
+                      StartOnLine()
                       Assert.True(WaitFor(Function() board.Count(":03 ") = 1 AndAlso board.Count(":01 ") >= 4))
                       Pump(200)
                       Assert.True(AllSwitches(Color.Red))
@@ -39,7 +39,7 @@ Public Class BoardTests
     Sub AClickSwitchesTheRelayAndTheNextFramesConfirmIt()
         Using board As New Board
             RunUi(Sub()
-                      StartOnLine(board)
+                      StartOnLine()
                       Assert.True(WaitFor(Function() board.Count(":03 ") = 1))
                       Dim switch As PictureBox = Forms.frmMain.switchArray(0)
                       Raise(switch, "OnClick")
@@ -60,7 +60,7 @@ Public Class BoardTests
     Sub APulledBoardTurnsThePanelYellowAndOffLine()
         Using board As New Board, lines As New LogLines
             RunUi(Sub()
-                      StartOnLine(board)
+                      StartOnLine()
                       Assert.True(WaitFor(Function() board.Count(":01 ") >= 3))
                       board.Unplug()
                       Assert.True(WaitFor(Function() Forms.frmMain.tssOnLine.Text = "Off Line"))
@@ -173,7 +173,7 @@ Public Class BoardTests
         End Using
     End Sub
 
-    Private Shared Function Connect(ByVal board As FakeBoard) As frmConnectRemoteCtrl
+    Private Shared Function Connect() As frmConnectRemoteCtrl
         ClearRegistry()
         Dim dialog As frmConnectRemoteCtrl = Forms.frmConnectRemoteCtrl
         dialog.comm = New SerialHID
@@ -185,7 +185,7 @@ Public Class BoardTests
     Sub TheIdAnswerMustNameTheBoardAndGivesTheFirmware()
         Using board As New FakeBoard(Function(command) If(command = ":99", ":99 ID RCtrl-8REL 02.07 TELTATIX rctrl" & vbCr, ":ACK " & vbCr))
             RunUi(Sub()
-                      Dim dialog As frmConnectRemoteCtrl = Connect(board)
+                      Dim dialog As frmConnectRemoteCtrl = Connect()
                       Assert.Equal(2, dialog.status)
                       Assert.Equal("02.07", CommonRCtrl.versionFW)
                       Assert.Equal("RCtrl unit found.", dialog.lblMessage.Text)
@@ -193,7 +193,7 @@ Public Class BoardTests
         End Using
         Using board As New FakeBoard(Function(command) ":99 ID RCtrl-8REL 01.02 another unit" & vbCr)
             RunUi(Sub()
-                      Dim dialog As frmConnectRemoteCtrl = Connect(board)
+                      Dim dialog As frmConnectRemoteCtrl = Connect()
                       Assert.Equal(0, dialog.status)
                       Assert.Equal("RCtrl unit not found.", dialog.lblMessage.Text)
                   End Sub)
@@ -204,7 +204,7 @@ Public Class BoardTests
     Sub ABoardThatAnswersNothingIsAskedThreeTimesAndNotFound()
         Using board As New FakeBoard(Function(command) vbCr)
             RunUi(Sub()
-                      Dim dialog As frmConnectRemoteCtrl = Connect(board)
+                      Dim dialog As frmConnectRemoteCtrl = Connect()
                       Assert.Equal(0, dialog.status)
                       Assert.Equal(3, board.Count(":99"))
                   End Sub)
