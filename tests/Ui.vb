@@ -20,7 +20,7 @@ Module Ui
     End Property
 
     ''' <summary>
-    ''' Runs body on a new thread with an empty registry, then closes what it opened.
+    ''' Runs body on a new thread, whose default forms are its own, then closes what it opened.
     ''' </summary>
     Sub RunUi(ByVal body As Action)
         Dim failure As Exception = Nothing
