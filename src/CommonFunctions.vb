@@ -25,8 +25,8 @@ Module CommonFunctions
     Public Declare Function GetTickCount Lib "kernel32.dll" () As Integer
     Public Declare Sub Sleep Lib "kernel32" (ByVal dwMiliseconds As Integer)
 
-    Public Declare Function QueryPerformanceCounter Lib "kernel32" (ByRef X As Decimal) As Boolean
-    Public Declare Function QueryPerformanceFrequency Lib "kernel32" (ByRef X As Decimal) As Boolean
+    Public Declare Function QueryPerformanceCounter Lib "kernel32" (ByRef X As Long) As Boolean
+    Public Declare Function QueryPerformanceFrequency Lib "kernel32" (ByRef X As Long) As Boolean
 
     Private Declare Function GetLocaleInfo Lib "kernel32" Alias "GetLocaleInfoA" _
     (ByVal Locale As Integer, ByVal LCType As Integer, _
@@ -154,9 +154,9 @@ Module CommonFunctions
         Lin = New String("a", 10)
         L = GetLocaleInfo(LOCALE_USER_DEFAULT, _
                           LOCALE_STHOUSAND, Lin, 10)
-        ' Left keeps only the length the API reports. A failed call returns 0, which gives an
-        ' empty string.
-        ThousandSeparator = Left(Lin, L)
+        ' The length the API reports counts the terminating null, which Left drops. A failed call
+        ' returns 0, which gives an empty string.
+        ThousandSeparator = Left(Lin, Max(L - 1, 0))
     End Function
 
     Public Function decimalSeparator() As String

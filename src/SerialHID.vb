@@ -482,6 +482,7 @@ Public Class SerialHID
         Catch ex As Exception
             ' Any exception during the read is reported as the board being removed.
             RaiseEvent ThreadConnectionLost(Me, "HID reading device removed")
+            transferInProgress = False
             success = False
         End Try
 
@@ -687,7 +688,7 @@ Public Class SerialHID
         If [event] IsNot Nothing Then
             For Each handler As [Delegate] In [event].GetInvocationList()
                 Dim syncer As System.ComponentModel.ISynchronizeInvoke = _
-                                           DirectCast(handler.Target, System.ComponentModel.ISynchronizeInvoke)
+                                           TryCast(handler.Target, System.ComponentModel.ISynchronizeInvoke)
                 If syncer IsNot Nothing AndAlso syncer.InvokeRequired Then
                     syncer.BeginInvoke(handler, data)
                 Else

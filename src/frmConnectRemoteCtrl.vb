@@ -39,7 +39,6 @@ Public Class frmConnectRemoteCtrl
             myStatus = 0
             Beep()
             System.Threading.Thread.Sleep(1000)
-            Me.Visible = False
 
         Else
             ' found R.Ctrl retrieve version
@@ -129,7 +128,7 @@ Public Class frmConnectRemoteCtrl
         If Not [event] Is Nothing Then
             For Each handler As [Delegate] In [event].GetInvocationList()
                 Dim syncInvoke As System.ComponentModel.ISynchronizeInvoke = _
-                    DirectCast(handler.Target, System.ComponentModel.ISynchronizeInvoke)
+                    TryCast(handler.Target, System.ComponentModel.ISynchronizeInvoke)
                 If (Not (syncInvoke) Is Nothing AndAlso syncInvoke.InvokeRequired) Then
                     syncInvoke.BeginInvoke(handler, data)
                 Else
@@ -344,5 +343,7 @@ Public Class frmConnectRemoteCtrl
         ' returned and the form can paint.
         tmrConnect.Enabled = False   ' one shot = off
         tryToConnect()
+        ' Only the first try hides the form when it fails; Retry keeps it shown.
+        If myStatus <> 2 Then Me.Visible = False
     End Sub
 End Class

@@ -28,9 +28,12 @@ Public Class BoardTests
         Using board As New Board
             RunUi(Sub()
                       StartOnLine()
+                      Dim heard As Boolean = False
+                      AddHandler Forms.frmConnectRemoteCtrl.comm.readStatus, Sub(sender, buffer) heard = True
                       Assert.True(WaitFor(Function() board.Count(":03 ") = 1 AndAlso board.Count(":01 ") >= 4))
                       Pump(200)
                       Assert.True(AllSwitches(Color.Red))
+                      Assert.True(heard)
                   End Sub)
         End Using
     End Sub
@@ -61,11 +64,14 @@ Public Class BoardTests
         Using board As New Board, lines As New LogLines
             RunUi(Sub()
                       StartOnLine()
+                      Dim told As Boolean = False
+                      AddHandler Forms.frmConnectRemoteCtrl.connectionLost, Sub(sender, status) told = True
                       Assert.True(WaitFor(Function() board.Count(":01 ") >= 3))
                       board.Unplug()
                       Assert.True(WaitFor(Function() Forms.frmMain.tssOnLine.Text = "Off Line"))
                       Assert.True(WaitFor(Function() lines.Has("RCtrl: unit NOT CONNECTED.")))
                       Assert.True(AllSwitches(Color.Yellow))
+                      Assert.True(told)
                   End Sub)
         End Using
     End Sub
@@ -158,6 +164,26 @@ Public Class BoardTests
                       Assert.Equal({"position 01000000", "status 10000000", "status 11111111"}, poller.Raised.Take(3))
                   End Sub)
         End Using
+    End Sub
+
+    <Fact>
+    Sub PollingResumesAfterAReadThatFailed()
+        RunUi(Sub()
+                  Dim poller As Poller
+                  Using silent As New FakeBoard(Function(command) Nothing), lines As New LogLines
+                      poller = New Poller
+                      Assert.True(WaitFor(Function() silent.Count(":01") = 1))
+                      silent.Dispose()
+                      Assert.True(WaitFor(Function() lines.Has("HID: collect data ERROR device not connected.")))
+                  End Using
+                  Using board As New FakeBoard(Function(command) FakeBoard.Record(1, "00000000"))
+                      Assert.True(poller.Comm.FindTheHid())
+                      poller.Comm.resumeRX()
+                      Assert.True(WaitFor(Function() board.Count(":01") >= 2))
+                      poller.Comm.pauseRX()
+                      poller.Comm.ClosePort()
+                  End Using
+              End Sub)
     End Sub
 
     <Fact>
