@@ -21,9 +21,10 @@ Module RegistryHelper
         regKeyRead = My.Computer.Registry.CurrentUser.OpenSubKey(RootWin2, True)
         If regKeyRead Is Nothing Then
             ' se la chiave o la sezione non esiste, la crea e assegna il default
-            My.Computer.Registry.CurrentUser.CreateSubKey(RootWin2)
+            My.Computer.Registry.CurrentUser.CreateSubKey(RootWin2).Close()
             regKeyRead = My.Computer.Registry.CurrentUser.OpenSubKey(RootWin2, True)
             regKeyRead.SetValue(Key, DefaultValue)
+            regKeyRead.Close()
             My.Computer.Registry.CurrentUser.Close()
             ' DefaultValue must not be Nothing, because SetValue and ToString both fail on it.
             Log.logMsg(3, "REG: created new key [" + Section + "] [" + Key + " / " + DefaultValue.ToString + "].")
@@ -36,7 +37,8 @@ Module RegistryHelper
                 Log.logMsg(3, "REG: created new key [" + Section + "] [" + Key + "] value [" + DefaultValue.ToString + "].")
             End If
             ' Returns the stored type as Object, and the caller converts it.
-            Return regKeyRead.GetValue(Key, DefaultValue)
+            registryRead = regKeyRead.GetValue(Key, DefaultValue)
+            regKeyRead.Close()
         End If
     End Function
 
@@ -49,7 +51,7 @@ Module RegistryHelper
 
         If regKeyWrite Is Nothing Then
             ' se la chiave o la sezione non esiste, la crea e assegna il default
-            My.Computer.Registry.CurrentUser.CreateSubKey(RootWin2)
+            My.Computer.Registry.CurrentUser.CreateSubKey(RootWin2).Close()
             regKeyWrite = My.Computer.Registry.CurrentUser.OpenSubKey(RootWin2, True)
             regKeyWrite.SetValue(Key, Value)
             My.Computer.Registry.CurrentUser.Close()
@@ -58,6 +60,7 @@ Module RegistryHelper
             regKeyWrite.SetValue(Key, Value)
             My.Computer.Registry.CurrentUser.Close()
         End If
+        regKeyWrite.Close()
     End Sub
 
     Sub registryDelete(Optional ByVal Section As String = Nothing, Optional ByVal Key As String = Nothing)
@@ -91,8 +94,10 @@ Module RegistryHelper
                 My.Computer.Registry.CurrentUser.DeleteSubKeyTree(RootWin2)
                 Log.logMsg(3, "REG: deleted all key: [" + RootWin2 + "].")
             End If
+            deleteKey.Close()
             My.Computer.Registry.CurrentUser.Close()
         Catch ex As Exception
+            Log.logMsg(4, "REG: delete failed [" + RootWin2 + "] [" + ex.Message + "].")
         End Try
     End Sub
 

@@ -90,6 +90,7 @@ Public Class frmLog
 
         saveLog()
         Log.logTitle("Log window closed")
+        RemoveHandler Log.logMsgEvt, AddressOf displayMsg
 
     End Sub
 
