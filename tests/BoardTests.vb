@@ -170,10 +170,11 @@ Public Class BoardTests
     Sub PollingResumesAfterAReadThatFailed()
         RunUi(Sub()
                   Dim poller As Poller
-                  Using silent As New FakeBoard(Function(command) Nothing), lines As New LogLines
-                      poller = New Poller
-                      Assert.True(WaitFor(Function() silent.Count(":01") = 1))
-                      silent.Dispose()
+                  Using lines As New LogLines
+                      Using silent As New FakeBoard(Function(command) Nothing)
+                          poller = New Poller
+                          Assert.True(WaitFor(Function() silent.Count(":01") = 1))
+                      End Using
                       Assert.True(WaitFor(Function() lines.Has("HID: collect data ERROR device not connected.")))
                   End Using
                   Using board As New FakeBoard(Function(command) FakeBoard.Record(1, "00000000"))
