@@ -481,8 +481,8 @@ Public Class SerialHID
             End If
         Catch ex As Exception
             ' Any exception during the read is reported as the board being removed.
-            RaiseEvent ThreadConnectionLost(Me, "HID reading device removed")
             transferInProgress = False
+            RaiseEvent ThreadConnectionLost(Me, "HID reading device removed")
             success = False
         End Try
 
