@@ -12,7 +12,7 @@ Module CommonRCtrl
     Public ProductID As Object = New Integer() {&HFE07} ' rev dell'applicazione
     Public Const STR_ID As String = "teltatix RCtrl" ' identificativo breve
     Public Const DESC_ID As String = "teltatix Remote Control" ' descrizione
-    Public Const CURRENT_SW As String = "01.02" ' current firmware release
+    Public Const CURRENT_SW As String = "01.02" ' current software release
 
     Public versionFW As String = "--.--" ' default value until connection
     Public descrFW As String = ""

@@ -72,12 +72,12 @@ Public Class SerialHID
     Public Sub New()
 
         'Set the data collect interval
-        tmrContinuousDataCollect = New System.Timers.Timer(500)
+        tmrContinuousDataCollect = New System.Timers.Timer(DATA_COLLECT)
         ' Both timers are Shared, so constructing another SerialHID replaces them for every
         ' instance.
         tmrContinuousDataCollect.Stop()
         ' The interval comes from the registry, with a default of 500 ms.
-        tmrContinuousDataCollect.Interval = RegistryHelper.registryRead("UsbPort", "DataCollect", 500)
+        tmrContinuousDataCollect.Interval = RegistryHelper.registryRead("UsbPort", "DataCollect", DATA_COLLECT)
         AddHandler tmrContinuousDataCollect.Elapsed, New System.Timers.ElapsedEventHandler(AddressOf OnDataCollect)
         Log.logMsg(LogMsg.DEBUG, "HID: data collect intervall mSec [" & tmrContinuousDataCollect.Interval.ToString & "].")
 
@@ -259,10 +259,10 @@ Public Class SerialHID
                         If success Then
                             ' VendorID is compared in decimal. checkProductID is always called,
                             ' because And does not short-circuit.
-                            If MyHid.DeviceAttributes.VendorID = 1240 And checkProductID(CStr(MyHid.DeviceAttributes.ProductID)) Then
+                            If MyHid.DeviceAttributes.VendorID = VENDOR_ID And checkProductID(CStr(MyHid.DeviceAttributes.ProductID)) Then
                                 myDeviceDetected = True
                                 myDevicePathName = DevicePathName(memberIndex)
-                                Log.logMsg(LogMsg.DEBUG, "HID: Remote_Rele unit board detected VID[&" & Hex(CUShort(1240)).PadLeft(4, "0"c) & "] PID[&" & Hex(MyHid.DeviceAttributes.ProductID).PadLeft(4, "0"c) & "][&" & Hex(MyHid.DeviceAttributes.VersionNumber).PadLeft(4, "0"c) & "].")
+                                Log.logMsg(LogMsg.DEBUG, "HID: Remote_Rele unit board detected VID[&" & Hex(VENDOR_ID).PadLeft(4, "0"c) & "] PID[&" & Hex(MyHid.DeviceAttributes.ProductID).PadLeft(4, "0"c) & "][&" & Hex(MyHid.DeviceAttributes.VersionNumber).PadLeft(4, "0"c) & "].")
                             Else
                                 'It's not a match so close the handle.
                                 myDeviceDetected = False
@@ -595,7 +595,7 @@ Public Class SerialHID
             If transferInProgress = False Then
 
                 'request the board status
-                SendOutputReports(CommonFunctions.StrToByteArray(":01" & vbCr))
+                SendOutputReports(CommonFunctions.StrToByteArray(CMD_ReadStatus))
                 ' success is the shared field set by the call just made. A failed send or read
                 ' exits without restarting the timer, so polling stays stopped until resumeRX.
                 If success = False Then

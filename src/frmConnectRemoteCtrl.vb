@@ -19,7 +19,7 @@ Public Class frmConnectRemoteCtrl
 
     Private Sub frmConnect_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.Icon = My.Resources.Resources.serialPort
-        lblAuthor.Text = "teltatix RCtrl v01.02"
+        lblAuthor.Text = STR_ID & " v" & CURRENT_SW
         ProgressBar1.Visible = False
 
         'show correct info
@@ -44,7 +44,7 @@ Public Class frmConnectRemoteCtrl
             ' found R.Ctrl retrieve version
             If testFwVersion() Then
                 lblMessage.Text = "RCtrl unit found."
-                sendAck(":95" & vbCr)
+                sendAck(CMD_TAKECONTROL)
                 ' The form stays visible for one tick, about 1 second, so the result can be read.
                 tmrVisible.Enabled = True
 
@@ -74,14 +74,14 @@ Public Class frmConnectRemoteCtrl
             If comm.FindTheHid() Then
                 ' board found
                 Log.logMsg(0, "CON: read ID msg on port " & "[HID" & "].")
-                rxStr = sendAndReceive(":99" & vbCr)
+                rxStr = sendAndReceive(CMD_ID)
 
                 ' The match ignores case, and the text may appear anywhere in the reply.
-                If InStr(rxStr, "teltatix RCtrl", CompareMethod.Text) > 0 Then
+                If InStr(rxStr, STR_ID, CompareMethod.Text) > 0 Then
                     ' Mid is 1-based, so the version is characters 19 to 23 of the reply. A
                     ' shorter reply gives a shorter or empty string and does not throw.
                     CommonRCtrl.versionFW = Mid(rxStr, 19, 5)
-                    CommonRCtrl.descrFW = "teltatix Remote Control"
+                    CommonRCtrl.descrFW = DESC_ID
                     Log.logMsg(0, "CON: board [" & Mid(rxStr, 8, 10) & "] [" & CommonRCtrl.versionFW & "] FOUND on port [HID].")
                     myStatus = 2
                     Return True
@@ -145,7 +145,7 @@ Public Class frmConnectRemoteCtrl
 
         Log.logMsg(2, "CON: SendACK [" & msg & "].")
 
-        For retryN = 1 To 3
+        For retryN = 1 To RETRY_MAX
             If comm.SendOutputReports(CommonFunctions.StrToByteArray(msg)) Then
                 rxStr = CommonFunctions.BufferToMsg(comm.ReadInputReports(False))
                 ' The match must be exact, including the trailing space.
@@ -176,7 +176,7 @@ Public Class frmConnectRemoteCtrl
 
         ' A failed send is not checked. Only an empty reply causes a retry, and after three empty
         ' replies the result is "", which testHid treats as an unrecognized board.
-        For retryN = 1 To 3
+        For retryN = 1 To RETRY_MAX
             comm.SendOutputReports(CommonFunctions.StrToByteArray(msg))
             rxStr = CommonFunctions.BufferToMsg(comm.ReadInputReports(False))
             ' check if we got something

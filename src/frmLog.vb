@@ -34,7 +34,7 @@ Public Class frmLog
         Dim appName = Path.GetFileName(Application.ExecutablePath)
 
         Me.Location = New Point(frmX, frmY)
-        Me.Text = "Debug Log teltatix RCtrl [" & appName & "]"
+        Me.Text = "Debug Log " & STR_ID & " [" & appName & "]"
 
         ' --- Connect the events to the debug window
         AddHandler Log.logMsgEvt, AddressOf displayMsg
@@ -79,7 +79,7 @@ Public Class frmLog
         Log.logMsg(Log.eMsgLevL.l0, "LOG: " & lblLogFile.Text)
         Log.logMsg(Log.eMsgLevL.l0, "LOG: Windows path [" & DetectFramework.WindowsPath & "].")
         Log.logMsg(Log.eMsgLevL.l0, "LOG: .Net Framework [" & DetectFramework.FrameworkVersion & "].")
-        Log.logMsg(Log.eMsgLevL.l0, "LOG: S/W [" & appName & "] vers. [01.02].")
+        Log.logMsg(Log.eMsgLevL.l0, "LOG: S/W [" & appName & "] vers. [" & CURRENT_SW & "].")
         Log.logMsg(Log.eMsgLevL.l0, "LOG: Logging alive messages [" & CommonFunctions.flagAliveMsg.ToString & "]")
         Log.logMsg(Log.eMsgLevL.l0, "LOG: Application messaging: [" & RegistryHelper.registryRead("Net", "EnableMessaging", False).ToString() & "].")
         Log.logMsg(Log.eMsgLevL.l0, "LOG: Application caption: [" + RegistryHelper.registryRead("Net", "ApplicationWindowText", "FC3 ReceiveMsg") + "].")
@@ -122,7 +122,7 @@ Public Class frmLog
     Private Sub SetDisplayText(ByVal newText As String, ByVal messageType As Integer)
 
         ' Type 5 turns the whole list red and blocks with a modal box before the line is added.
-        If messageType = 5 Then
+        If messageType = Log.MessageType.FATAL Then
             lbHex.ForeColor = Color.Red
             MsgBox(newText, MsgBoxStyle.OkOnly, "FATAL ERROR")
         End If

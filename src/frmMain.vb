@@ -31,14 +31,14 @@ Public Class frmMain
                              ByVal e As System.EventArgs) Handles MyBase.Load
         ' This must be set before the first registry read or write, since every later setting is
         ' read under this key.
-        registryKeyValue = "Software\BrareVik\RCtrl\"
+        registryKeyValue = REGISTRY_KEY
         ' When an older instance is running, End stops this process here, before any setting is
         ' read or the board is contacted.
         If AlreadyRunning() Then End
         Log.flagDebug = CBool(registryRead("Main", "Debug", False))
         updateRegistry()
 
-        Log.debugLogFileName = registryRead("Main", "DebugLogPath", getdataDir()) + "\" + "RCtrlDebug.log"
+        Log.debugLogFileName = registryRead("Main", "DebugLogPath", getdataDir()) + "\" + DEBUG_LOG_FILENAME
         If flagDebug And registryRead("Main", "EnableDebugLog", False) Then
             frmLog.Show()
         End If
@@ -195,10 +195,10 @@ Public Class frmMain
     Private Sub updateRegistry()
         ' The default equals the current version, so a missing value never triggers
         ' registryDelete.
-        Dim progVersion As String = registryRead("Main", "Version", "01.02")
-        If progVersion = "01.02" Then Exit Sub
+        Dim progVersion As String = registryRead("Main", "Version", CURRENT_SW)
+        If progVersion = CURRENT_SW Then Exit Sub
         registryDelete(Nothing, Nothing)
-        progVersion = "01.02"
+        progVersion = CURRENT_SW
         registryWrite("Main", "Version", progVersion)
     End Sub
 
@@ -261,7 +261,7 @@ Public Class frmMain
         Me.Controls.Add(tmpTLPanel)
 
         Dim pictureName As String
-        For idx As Integer = 0 To 7
+        For idx As Integer = 0 To SWITCH_NUMBER
             switchArray(idx) = New PictureBox
             switchLabel(idx) = New TextBox
 
@@ -325,7 +325,7 @@ Public Class frmMain
         frmConnectRemoteCtrl.stopContinuosRxData()
 
         ' The reply is expected to be 13 bytes. Only bytes 4 to 11 are used, one per switch.
-        bufferRX = frmConnectRemoteCtrl.sendAndReceiveBuffer(":03" & vbCr, 13)
+        bufferRX = frmConnectRemoteCtrl.sendAndReceiveBuffer(CMD_ReadRelePosition, 13)
         Dim idx As Integer = 4
         ' The commanded states are loaded from the board only on the first read after a connect.
         If switchInit Then
@@ -340,7 +340,7 @@ Public Class frmMain
         End If
 
         'Read dati dalla scheda
-        bufferRX = frmConnectRemoteCtrl.sendAndReceiveBuffer(":01" & vbCr, 13)
+        bufferRX = frmConnectRemoteCtrl.sendAndReceiveBuffer(CMD_ReadStatus, 13)
 
         idx = 4
         For Each row As PictureBox In switchArray
@@ -378,7 +378,7 @@ Public Class frmMain
             End If
             idx += 1
         Next
-        frmConnectRemoteCtrl.sendCMD(":02" & mybuffer & vbCr)
+        frmConnectRemoteCtrl.sendCMD(CMD_SendRelePosition & mybuffer & vbCr)
 
     End Sub
 
