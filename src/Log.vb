@@ -28,10 +28,6 @@ Module Log
         FATAL = 5
     End Enum
 
-    Public Enum eMsgLevL
-        l0 = 0
-    End Enum
-
     Public Event logMsgEvt(ByVal msg As String, ByVal messageType As Integer)
 
     Public Sub logMsg(ByVal level As Integer, ByVal msg As String)

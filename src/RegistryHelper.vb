@@ -27,14 +27,14 @@ Module RegistryHelper
             regKeyRead.Close()
             My.Computer.Registry.CurrentUser.Close()
             ' DefaultValue must not be Nothing, because SetValue and ToString both fail on it.
-            Log.logMsg(3, "REG: created new key [" + Section + "] [" + Key + " / " + DefaultValue.ToString + "].")
+            Log.logMsg(Log.MessageType.WARNING, "REG: created new key [" + Section + "] [" + Key + " / " + DefaultValue.ToString + "].")
             Return DefaultValue
         Else
             ' The section exists but the value is missing: the default is stored, then read back.
             If regKeyRead.GetValue(Key) Is Nothing Then
                 regKeyRead.SetValue(Key, DefaultValue)
                 My.Computer.Registry.CurrentUser.Flush()
-                Log.logMsg(3, "REG: created new key [" + Section + "] [" + Key + "] value [" + DefaultValue.ToString + "].")
+                Log.logMsg(Log.MessageType.WARNING, "REG: created new key [" + Section + "] [" + Key + "] value [" + DefaultValue.ToString + "].")
             End If
             ' Returns the stored type as Object, and the caller converts it.
             registryRead = regKeyRead.GetValue(Key, DefaultValue)
@@ -55,7 +55,7 @@ Module RegistryHelper
             regKeyWrite = My.Computer.Registry.CurrentUser.OpenSubKey(RootWin2, True)
             regKeyWrite.SetValue(Key, Value)
             My.Computer.Registry.CurrentUser.Close()
-            Log.logMsg(3, "REG: created new key [" + Section + "] [" + Key + "] value [" + Value.ToString + "].")
+            Log.logMsg(Log.MessageType.WARNING, "REG: created new key [" + Section + "] [" + Key + "] value [" + Value.ToString + "].")
         Else
             regKeyWrite.SetValue(Key, Value)
             My.Computer.Registry.CurrentUser.Close()
@@ -84,20 +84,20 @@ Module RegistryHelper
             If Section IsNot Nothing Then
                 If Key IsNot Nothing Then
                     deleteKey.DeleteValue(Key, False)
-                    Log.logMsg(3, "REG: deleted key: [" + Section + "] [" + Key + "].")
+                    Log.logMsg(Log.MessageType.WARNING, "REG: deleted key: [" + Section + "] [" + Key + "].")
                 Else
                     My.Computer.Registry.CurrentUser.DeleteSubKey(RootWin2)
-                    Log.logMsg(3, "REG: deleted key: [" + Section + "].")
+                    Log.logMsg(Log.MessageType.WARNING, "REG: deleted key: [" + Section + "].")
                 End If
             Else
                 'per cancellare tutto il contenuto della sezione senza il nome della sezione
                 My.Computer.Registry.CurrentUser.DeleteSubKeyTree(RootWin2)
-                Log.logMsg(3, "REG: deleted all key: [" + RootWin2 + "].")
+                Log.logMsg(Log.MessageType.WARNING, "REG: deleted all key: [" + RootWin2 + "].")
             End If
             deleteKey.Close()
             My.Computer.Registry.CurrentUser.Close()
         Catch ex As Exception
-            Log.logMsg(4, "REG: delete failed [" + RootWin2 + "] [" + ex.Message + "].")
+            Log.logMsg(Log.MessageType.ERRORS, "REG: delete failed [" + RootWin2 + "] [" + ex.Message + "].")
         End Try
     End Sub
 
@@ -112,7 +112,7 @@ Module RegistryHelper
             My.Computer.Registry.CurrentUser.CreateSubKey(RootWin2)
             My.Computer.Registry.CurrentUser.Close()
             regKeyWrite = My.Computer.Registry.CurrentUser.OpenSubKey(RootWin2, True)
-            Log.logMsg(3, "REG: created new key: [" + Section + "] [" + Key + "] value [" + Value + "].")
+            Log.logMsg(Log.MessageType.WARNING, "REG: created new key: [" + Section + "] [" + Key + "] value [" + Value + "].")
         End If
         ' A String value is stored as REG_SZ.
         regKeyWrite.SetValue(Key, Value)
@@ -130,7 +130,7 @@ Module RegistryHelper
             My.Computer.Registry.CurrentUser.CreateSubKey(RootWin2)
             My.Computer.Registry.CurrentUser.Close()
             regKeyWrite = My.Computer.Registry.CurrentUser.OpenSubKey(RootWin2, True)
-            Log.logMsg(3, "REG: created new key [" + Section + "] [" + Key + "] value [" + Value.ToString + "].")
+            Log.logMsg(Log.MessageType.WARNING, "REG: created new key [" + Section + "] [" + Key + "] value [" + Value.ToString + "].")
         End If
         ' An Integer value is stored as REG_DWORD.
         regKeyWrite.SetValue(Key, Value)

@@ -23,7 +23,7 @@ Public Class frmConnectRemoteCtrl
         ProgressBar1.Visible = False
 
         'show correct info
-        Log.logMsg(0, "CON: loading drive: [HID].")
+        Log.logMsg(Log.MessageType.INFO, "CON: loading drive: [HID].")
         comm = New SerialHID
         AddHandler comm.ThreadConnectionLost, AddressOf myThreadConnectionLost
         tmrConnect.Enabled = True
@@ -36,7 +36,7 @@ Public Class frmConnectRemoteCtrl
         '  test HID
         If Not testHid() Then
             lblMessage.Text = "RCtrl unit not found."
-            myStatus = 0
+            myStatus = onLineStatus.offLine
             Beep()
             System.Threading.Thread.Sleep(1000)
 
@@ -55,7 +55,7 @@ Public Class frmConnectRemoteCtrl
             End If
             ' Status 2 is set even when the firmware is incompatible, so Retry stops looping in
             ' that case too.
-            myStatus = 2
+            myStatus = onLineStatus.onLine
 
         End If
 
@@ -67,13 +67,13 @@ Public Class frmConnectRemoteCtrl
         Dim rxStr As String
 
         ' Every path out of this function sets the status back to 0 or 2.
-        myStatus = 1
+        myStatus = onLineStatus.inProgress
 
         ' port into able to open
         Try
             If comm.FindTheHid() Then
                 ' board found
-                Log.logMsg(0, "CON: read ID msg on port " & "[HID" & "].")
+                Log.logMsg(Log.MessageType.INFO, "CON: read ID msg on port " & "[HID" & "].")
                 rxStr = sendAndReceive(CMD_ID)
 
                 ' The match ignores case, and the text may appear anywhere in the reply.
@@ -82,26 +82,26 @@ Public Class frmConnectRemoteCtrl
                     ' shorter reply gives a shorter or empty string and does not throw.
                     CommonRCtrl.versionFW = Mid(rxStr, 19, 5)
                     CommonRCtrl.descrFW = DESC_ID
-                    Log.logMsg(0, "CON: board [" & Mid(rxStr, 8, 10) & "] [" & CommonRCtrl.versionFW & "] FOUND on port [HID].")
-                    myStatus = 2
+                    Log.logMsg(Log.MessageType.INFO, "CON: board [" & Mid(rxStr, 8, 10) & "] [" & CommonRCtrl.versionFW & "] FOUND on port [HID].")
+                    myStatus = onLineStatus.onLine
                     Return True
                 Else
-                    Log.logMsg(3, "CON: board not recognized, got [" & rxStr & "].")
-                    myStatus = 0
+                    Log.logMsg(Log.MessageType.WARNING, "CON: board not recognized, got [" & rxStr & "].")
+                    myStatus = onLineStatus.offLine
                     Return False
                 End If
             Else
-                Log.logMsg(0, "CON: *** NO board FOUND ***.")
+                Log.logMsg(Log.MessageType.INFO, "CON: *** NO board FOUND ***.")
                 CommonRCtrl.descrFW = ""
-                myStatus = 0
+                myStatus = onLineStatus.offLine
                 Return False
             End If
 
         Catch ex As Exception
-            myStatus = 0
-            Log.logMsg(0, "CON: testHid exception [" & ex.Message & "].")
+            myStatus = onLineStatus.offLine
+            Log.logMsg(Log.MessageType.INFO, "CON: testHid exception [" & ex.Message & "].")
             CommonRCtrl.descrFW = ""
-            myStatus = 0
+            myStatus = onLineStatus.offLine
             Return False
         End Try
 
@@ -113,7 +113,7 @@ Public Class frmConnectRemoteCtrl
     End Function
 
     Private Sub myThreadConnectionLost(ByVal sender As Object, ByVal status As String)
-        myStatus = 0
+        myStatus = onLineStatus.offLine
 
         ' connectionLostEvent is the event's backing delegate. It is Nothing while no one is
         ' subscribed, and Raise then does nothing.
@@ -143,28 +143,28 @@ Public Class frmConnectRemoteCtrl
         Dim rxStr As String = ""
         Dim retryN As Integer
 
-        Log.logMsg(2, "CON: SendACK [" & msg & "].")
+        Log.logMsg(Log.MessageType.SENT, "CON: SendACK [" & msg & "].")
 
         For retryN = 1 To RETRY_MAX
             If comm.SendOutputReports(CommonFunctions.StrToByteArray(msg)) Then
                 rxStr = CommonFunctions.BufferToMsg(comm.ReadInputReports(False))
                 ' The match must be exact, including the trailing space.
                 If rxStr = ":ACK " Then
-                    Log.logMsg(1, "CON: SendACK received [" & rxStr & "].")
+                    Log.logMsg(Log.MessageType.RECEIVED, "CON: SendACK received [" & rxStr & "].")
                     Return True
                 End If
             End If
-            Log.logMsg(3, "CON: SendACK retry [" & retryN.ToString & "].")
+            Log.logMsg(Log.MessageType.WARNING, "CON: SendACK retry [" & retryN.ToString & "].")
         Next
 
-        Log.logMsg(3, "CON: SendACK missed ACK.")
+        Log.logMsg(Log.MessageType.WARNING, "CON: SendACK missed ACK.")
         Return False
 
     End Function
 
     Public Function sendCMD(ByVal msg As String) As Boolean
         ' just send command
-        Log.logMsg(2, "CON: SendCMD [" & msg & "].")
+        Log.logMsg(Log.MessageType.SENT, "CON: SendCMD [" & msg & "].")
         Return comm.SendOutputReports(CommonFunctions.StrToByteArray(msg))
     End Function
 
@@ -172,7 +172,7 @@ Public Class frmConnectRemoteCtrl
         Dim rxStr As String = ""
         Dim retryN As Integer
 
-        Log.logMsg(2, "CON: Send&Receive [" & msg & "].")
+        Log.logMsg(Log.MessageType.SENT, "CON: Send&Receive [" & msg & "].")
 
         ' A failed send is not checked. Only an empty reply causes a retry, and after three empty
         ' replies the result is "", which testHid treats as an unrecognized board.
@@ -182,13 +182,13 @@ Public Class frmConnectRemoteCtrl
             ' check if we got something
             If rxStr <> "" Then
                 ' some message has arrived
-                Log.logMsg(1, "CON: Send&Receive received [" & rxStr & "].")
+                Log.logMsg(Log.MessageType.RECEIVED, "CON: Send&Receive received [" & rxStr & "].")
                 Return rxStr
             End If
-            Log.logMsg(3, "CON: Send&Receive retry [" & retryN.ToString & "].")
+            Log.logMsg(Log.MessageType.WARNING, "CON: Send&Receive retry [" & retryN.ToString & "].")
         Next
 
-        Log.logMsg(1, "CON: [HID] Send&Receive timeout, no msg received.")
+        Log.logMsg(Log.MessageType.RECEIVED, "CON: [HID] Send&Receive timeout, no msg received.")
         Return ""
 
     End Function
@@ -216,7 +216,7 @@ Public Class frmConnectRemoteCtrl
         Dim bufferRX(65) As Byte
         Dim rxBuff(bytesNr) As Byte
 
-        Log.logMsg(2, "CON: Send&ReceiveBuffer [" & msg & "].")
+        Log.logMsg(Log.MessageType.SENT, "CON: Send&ReceiveBuffer [" & msg & "].")
 
         comm.SendOutputReports(CommonFunctions.StrToByteArray(msg))
         bufferRX = CType(comm.ReadInputReports(False), Byte())
@@ -234,7 +234,7 @@ Public Class frmConnectRemoteCtrl
         Dim bufferRX(65) As Byte
         Dim rxBuff(bytesNr) As Byte
 
-        Log.logMsg(2, "CON: ReceiveBuffer.")
+        Log.logMsg(Log.MessageType.SENT, "CON: ReceiveBuffer.")
 
         ' this will wait for data from console
         bufferRX = CType(comm.ReadInputReports(False), Byte())
@@ -255,7 +255,7 @@ Public Class frmConnectRemoteCtrl
 
         rxStr = CommonFunctions.BufferToMsg(comm.ReadInputReports(False))
 
-        Log.logMsg(1, "CON: Receive [" & rxStr & "].")
+        Log.logMsg(Log.MessageType.RECEIVED, "CON: Receive [" & rxStr & "].")
 
         Return rxStr
 
@@ -263,16 +263,16 @@ Public Class frmConnectRemoteCtrl
 
     Sub startContinuosRxData()
         ' start receiving data continuosly
-        Log.logMsg(1, "CON: start RX events.")
+        Log.logMsg(Log.MessageType.RECEIVED, "CON: start RX events.")
         comm.resumeRX()
-        Log.logMsg(1, "CON: enabled RX events.")
+        Log.logMsg(Log.MessageType.RECEIVED, "CON: enabled RX events.")
     End Sub
 
     Sub stopContinuosRxData()
         ' stop receiving data continuosly
-        Log.logMsg(1, "CON: stop RX events")
+        Log.logMsg(Log.MessageType.RECEIVED, "CON: stop RX events")
         comm.pauseRX()
-        Log.logMsg(1, "CON: disabled RX events.")
+        Log.logMsg(Log.MessageType.RECEIVED, "CON: disabled RX events.")
     End Sub
 
     Public Property status() As Integer
@@ -293,7 +293,7 @@ Public Class frmConnectRemoteCtrl
     Private Sub btnExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExit.Click
         ' drop the comm port
         comm.ClosePort()
-        Log.logMsg(0, "CON: exit")
+        Log.logMsg(Log.MessageType.INFO, "CON: exit")
         End
     End Sub
 
@@ -313,7 +313,7 @@ Public Class frmConnectRemoteCtrl
             ProgressBar1.PerformStep()
             Me.Refresh()
             tryToConnect()
-            If myStatus = 2 Then Exit For
+            If myStatus = onLineStatus.onLine Then Exit For
 
             btnExit.Enabled = True
             ' Clicks made while the thread sleeps are only handled by DoEvents. Exit is re-enabled
@@ -329,7 +329,7 @@ Public Class frmConnectRemoteCtrl
 
     Private Sub btnContinue_Click1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnContinue.Click
         Me.Visible = False
-        Log.logMsg(0, "CON: continue OFF LINE")
+        Log.logMsg(Log.MessageType.INFO, "CON: continue OFF LINE")
     End Sub
 
     Private Sub tmrVisible_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrVisible.Tick
@@ -344,6 +344,6 @@ Public Class frmConnectRemoteCtrl
         tmrConnect.Enabled = False   ' one shot = off
         tryToConnect()
         ' Only the first try hides the form when it fails; Retry keeps it shown.
-        If myStatus <> 2 Then Me.Visible = False
+        If myStatus <> onLineStatus.onLine Then Me.Visible = False
     End Sub
 End Class

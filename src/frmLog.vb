@@ -71,18 +71,18 @@ Public Class frmLog
         Log.logTitle("-----")
 
         ' --- Logging ---
-        Log.logMsg(Log.eMsgLevL.l0, "===> " & appName)
+        Log.logMsg(Log.MessageType.INFO, "===> " & appName)
         Log.logTitle("System")
-        Log.logMsg(Log.eMsgLevL.l0, msgLog & " v" & My.Computer.Info.OSVersion & "].")
+        Log.logMsg(Log.MessageType.INFO, msgLog & " v" & My.Computer.Info.OSVersion & "].")
 
-        Log.logMsg(Log.eMsgLevL.l0, "LOG: Stopwacth high resolution [" & System.Diagnostics.Stopwatch.IsHighResolution.ToString() & "].")
-        Log.logMsg(Log.eMsgLevL.l0, "LOG: " & lblLogFile.Text)
-        Log.logMsg(Log.eMsgLevL.l0, "LOG: Windows path [" & DetectFramework.WindowsPath & "].")
-        Log.logMsg(Log.eMsgLevL.l0, "LOG: .Net Framework [" & DetectFramework.FrameworkVersion & "].")
-        Log.logMsg(Log.eMsgLevL.l0, "LOG: S/W [" & appName & "] vers. [" & CURRENT_SW & "].")
-        Log.logMsg(Log.eMsgLevL.l0, "LOG: Logging alive messages [" & CommonFunctions.flagAliveMsg.ToString & "]")
-        Log.logMsg(Log.eMsgLevL.l0, "LOG: Application messaging: [" & RegistryHelper.registryRead("Net", "EnableMessaging", False).ToString() & "].")
-        Log.logMsg(Log.eMsgLevL.l0, "LOG: Application caption: [" + RegistryHelper.registryRead("Net", "ApplicationWindowText", "FC3 ReceiveMsg") + "].")
+        Log.logMsg(Log.MessageType.INFO, "LOG: Stopwacth high resolution [" & System.Diagnostics.Stopwatch.IsHighResolution.ToString() & "].")
+        Log.logMsg(Log.MessageType.INFO, "LOG: " & lblLogFile.Text)
+        Log.logMsg(Log.MessageType.INFO, "LOG: Windows path [" & DetectFramework.WindowsPath & "].")
+        Log.logMsg(Log.MessageType.INFO, "LOG: .Net Framework [" & DetectFramework.FrameworkVersion & "].")
+        Log.logMsg(Log.MessageType.INFO, "LOG: S/W [" & appName & "] vers. [" & CURRENT_SW & "].")
+        Log.logMsg(Log.MessageType.INFO, "LOG: Logging alive messages [" & CommonFunctions.flagAliveMsg.ToString & "]")
+        Log.logMsg(Log.MessageType.INFO, "LOG: Application messaging: [" & RegistryHelper.registryRead("Net", "EnableMessaging", False).ToString() & "].")
+        Log.logMsg(Log.MessageType.INFO, "LOG: Application caption: [" + RegistryHelper.registryRead("Net", "ApplicationWindowText", "FC3 ReceiveMsg") + "].")
 
     End Sub
 
@@ -151,18 +151,18 @@ Public Class frmLog
             lbPort.Items.Add(pName)
             myStr = myStr & pName & " "
         Next
-        Log.logMsg(Log.eMsgLevL.l0, "LOG: Port list [" & myStr & "].")
+        Log.logMsg(Log.MessageType.INFO, "LOG: Port list [" & myStr & "].")
 
     End Sub
 
     Private Sub btnStartStop_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnStartStop.Click
 
         If btnStartStop.Text = "Stop" Then
-            Log.logMsg(Log.eMsgLevL.l0, "LOG: Log window update stopped.")
+            Log.logMsg(Log.MessageType.INFO, "LOG: Log window update stopped.")
             btnStartStop.Text = "Start"
         Else
             btnStartStop.Text = "Stop"
-            Log.logMsg(Log.eMsgLevL.l0, "LOG: Log window update restarted.")
+            Log.logMsg(Log.MessageType.INFO, "LOG: Log window update restarted.")
         End If
 
     End Sub
@@ -170,7 +170,7 @@ Public Class frmLog
     Private Sub btnClear_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClear.Click
 
         lbHex.Items.Clear()
-        Log.logMsg(Log.eMsgLevL.l0, "LOG: Log window cleared.")
+        Log.logMsg(Log.MessageType.INFO, "LOG: Log window cleared.")
 
     End Sub
 
@@ -185,7 +185,7 @@ Public Class frmLog
         ' Checked has already toggled when Click fires.
         CommonFunctions.flagAliveMsg = chbMsgAlive.Checked
         RegistryHelper.registryWrite("Main", "DebugAliveMsg", CommonFunctions.flagAliveMsg)
-        Log.logMsg(Log.eMsgLevL.l0, "LOG: Logging alive messages [" & CommonFunctions.flagAliveMsg.ToString & "]")
+        Log.logMsg(Log.MessageType.INFO, "LOG: Logging alive messages [" & CommonFunctions.flagAliveMsg.ToString & "]")
 
     End Sub
 

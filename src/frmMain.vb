@@ -22,7 +22,7 @@ Public Class frmMain
         registryWrite("Status", "MainHeight", Me.Size.Height)
         If Log.flagDebug Then
             Log.logTitle("RCtrl program exit.")
-            Log.logMsg(0, "DELAY 2 sec.")
+            Log.logMsg(Log.MessageType.INFO, "DELAY 2 sec.")
             Thread.Sleep(1000)
         End If
     End Sub
@@ -67,13 +67,13 @@ Public Class frmMain
         Next
         ' Status 2 means connected. Any other value leaves the panel offline until a device change
         ' in WndProc connects it.
-        If frmConnectRemoteCtrl.status = 2 Then
-            setOnLineLed(2)
+        If frmConnectRemoteCtrl.status = onLineStatus.onLine Then
+            setOnLineLed(onLineStatus.onLine)
             frmConnectRemoteCtrl.startContinuosRxData()
-            Log.logMsg(0, "RCtrl: unit CONNECTED.")
+            Log.logMsg(Log.MessageType.INFO, "RCtrl: unit CONNECTED.")
         Else
-            setOnLineLed(0)
-            Log.logMsg(3, "RCtrl: unit NOT CONNECTED.")
+            setOnLineLed(onLineStatus.offLine)
+            Log.logMsg(Log.MessageType.WARNING, "RCtrl: unit NOT CONNECTED.")
         End If
         AddHandler frmConnectRemoteCtrl.comm.readStatus, AddressOf updateSwitchStatus
         AddHandler frmConnectRemoteCtrl.comm.readRelePosition, AddressOf initSwitch
@@ -85,8 +85,8 @@ Public Class frmMain
         versionFW = "--.--"
         descrFW = ""
         clearSwitchStatus()
-        setOnLineLed(0)
-        Log.logMsg(3, "RCtrl: unit NOT CONNECTED.")
+        setOnLineLed(onLineStatus.offLine)
+        Log.logMsg(Log.MessageType.WARNING, "RCtrl: unit NOT CONNECTED.")
 
     End Sub
 
@@ -132,7 +132,7 @@ Public Class frmMain
     End Sub
 
     Private Sub switchArray_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        If frmConnectRemoteCtrl.status = 0 Then Exit Sub
+        If frmConnectRemoteCtrl.status = onLineStatus.offLine Then Exit Sub
         Dim p As PictureBox
         p = sender
         ' The new commanded state is shown yellow until a status frame from the board confirms it.
@@ -169,22 +169,22 @@ Public Class frmMain
         Dim imageFileName As Bitmap = Nothing
         ' Any other status leaves the image empty and the text unchanged.
         Select Case status
-            Case 0
+            Case onLineStatus.offLine
                 tssOnLine.Text = "Off Line"
                 imageFileName = My.Resources.red_off
-            Case 1
+            Case onLineStatus.inProgress
                 tssOnLine.Text = "Connecting"
                 imageFileName = My.Resources.red_on
-            Case 2
+            Case onLineStatus.onLine
                 tssOnLine.Text = "On Line"
                 imageFileName = My.Resources.green_blink
-            Case 3
+            Case onLineStatus.onLineLogging
                 tssOnLine.Text = "Collecting Data"
                 imageFileName = My.Resources.yellow_blink
-            Case 4
+            Case onLineStatus.onHold
                 tssOnLine.Text = "On Hold"
                 imageFileName = My.Resources.red_on
-            Case 5
+            Case onLineStatus.wait
                 tssOnLine.Text = "WAIT..."
                 imageFileName = My.Resources.red_on
         End Select
@@ -316,7 +316,7 @@ Public Class frmMain
     End Sub
 
     Private Sub initSwitchStatus()
-        If frmConnectRemoteCtrl.status = 0 Then Exit Sub
+        If frmConnectRemoteCtrl.status = onLineStatus.offLine Then Exit Sub
 
         Dim bufferRX(128) As Byte
 
@@ -484,28 +484,28 @@ Public Class frmMain
                 Try
                     ' When the device tree changes, a connect is tried only while not connected.
                     ' When connected, a missing HID device marks the unit offline.
-                    If (m.WParam.ToInt32 = DBT_DEVNODES_CHANGED) And (frmConnectRemoteCtrl.status <> 2) Then
+                    If (m.WParam.ToInt32 = DBT_DEVNODES_CHANGED) And (frmConnectRemoteCtrl.status <> onLineStatus.onLine) Then
 
                         ' Find out if it's one of the devices this program 
                         ' is looking for.
-                        Log.logMsg(0, "MAIN: RCtrl unit board searching...")
+                        Log.logMsg(Log.MessageType.INFO, "MAIN: RCtrl unit board searching...")
                         frmConnectRemoteCtrl.tryToConnect()
-                        If frmConnectRemoteCtrl.status = 2 Then
-                            setOnLineLed(2)
+                        If frmConnectRemoteCtrl.status = onLineStatus.onLine Then
+                            setOnLineLed(onLineStatus.onLine)
                             ' This makes the first frame after reconnecting reload all switch
                             ' states.
                             switchInit = True
                             frmConnectRemoteCtrl.startContinuosRxData()
-                            Log.logMsg(0, "MAIN: RCtrl unit CONNECTED.")
+                            Log.logMsg(Log.MessageType.INFO, "MAIN: RCtrl unit CONNECTED.")
                             Log.logTitle("Start Connection executed")
                         Else
-                            setOnLineLed(0)
-                            Log.logMsg(4, "MAIN: RCtrl unit Connection failed")
+                            setOnLineLed(onLineStatus.offLine)
+                            Log.logMsg(Log.MessageType.ERRORS, "MAIN: RCtrl unit Connection failed")
                         End If
                     ElseIf Not frmConnectRemoteCtrl.comm.FindTheHid() Then
-                        frmConnectRemoteCtrl.status = 0
-                        setOnLineLed(0)
-                        Log.logMsg(0, "MAIN: RCtrl unit OFF LINE.")
+                        frmConnectRemoteCtrl.status = onLineStatus.offLine
+                        setOnLineLed(onLineStatus.offLine)
+                        Log.logMsg(Log.MessageType.INFO, "MAIN: RCtrl unit OFF LINE.")
                     End If
 
                 Catch ex As Exception

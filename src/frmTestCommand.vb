@@ -61,7 +61,7 @@ Public Class frmTestCommand
         ' Refresh first so the check below matches the enabled buttons.
         updateStatus()
 
-        If frmConnectRemoteCtrl.status = 2 Then
+        If frmConnectRemoteCtrl.status = onLineStatus.onLine Then
 
             ' A carriage return ends each command.
             frmConnectRemoteCtrl.sendCMD(tbTx_1.Text + Chr(13))
@@ -82,15 +82,15 @@ Public Class frmTestCommand
 
         Select Case frmConnectRemoteCtrl.status
 
-            Case 1
+            Case onLineStatus.inProgress
                 btnSend.Enabled = False
                 btnConnect.Enabled = False
                 lblStatus.Text = "Status: CONNECTING"
-            Case 0
+            Case onLineStatus.offLine
                 btnSend.Enabled = False
                 btnConnect.Enabled = True
                 lblStatus.Text = "Status: OFF LINE"
-            Case 2
+            Case onLineStatus.onLine
                 btnSend.Enabled = True
                 btnConnect.Enabled = False
                 lblStatus.Text = "Status: ON LINE"
