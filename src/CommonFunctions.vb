@@ -51,10 +51,7 @@ Module CommonFunctions
         HH_HELP_CONTEXT = &HF, _
         HH_CLOSE_ALL = &H12
 
-    ''' <summary>
-    ''' The string "False" converts to the Boolean False.
-    ''' </summary>
-    Public flagAliveMsg As Boolean = "False" ' abilita ASTERISCO nelle label di stato durante KEEP ALIVE
+    Public flagAliveMsg As Boolean = False ' abilita ASTERISCO nelle label di stato durante KEEP ALIVE
     Public TX_TIME As Integer = 0 ' in Osc ear txt file
     Public fondoScalaVolt As Single = 2.5 'PIC TTL level
     Public vRef As Double = 2.5 ' volt

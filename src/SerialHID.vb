@@ -106,8 +106,6 @@ Public Class SerialHID
     Private Sub GetInputReportData(ByVal ar As System.IAsyncResult)
         '   Retrieves an Input report from an interrupt IN pipe.
 
-        Const MODULE_NAME As String = "SerialHID"
-
         Dim byteNr As Integer
         Dim myBuffer() As Byte = Nothing
         Dim reportByte As String
@@ -227,8 +225,6 @@ Public Class SerialHID
         Dim outputReportBuffer() As Byte = Nothing
         Dim Result As Boolean
 
-        Const MODULE_NAME As String = "SerialHID"
-
         Try
 
             'Do not use try/catch when debugging with Visual Studio if "Thrown" is enabled under DebugExceptions.
@@ -257,8 +253,8 @@ Public Class SerialHID
                         MyHid.DeviceAttributes.Size = Marshal.SizeOf(MyHid.DeviceAttributes)
                         success = Hid.HidD_GetAttributes(hidHandle, MyHid.DeviceAttributes)
                         If success Then
-                            ' VendorID is compared in decimal. checkProductID is always called,
-                            ' because And does not short-circuit.
+                            ' checkProductID is always called, because And does not
+                            ' short-circuit.
                             If MyHid.DeviceAttributes.VendorID = VENDOR_ID And checkProductID(CStr(MyHid.DeviceAttributes.ProductID)) Then
                                 myDeviceDetected = True
                                 myDevicePathName = DevicePathName(memberIndex)
@@ -521,8 +517,6 @@ Public Class SerialHID
 
         'Device management uses the WM_DEVICECHANGE message 
         'to notify an application when a device has been inserted or removed from the system.
-
-        Const MODULE_NAME As String = "SerialHID"
 
         Try
 

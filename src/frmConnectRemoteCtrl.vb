@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Public Class frmConnectRemoteCtrl
 
     ' local constants
-    Const kaFCAccess As Integer = 5
+    Const CONNECT_RETRIES As Integer = 5
 
     ' serial port constants 
     Public Const PURGE_RX As Integer = 1
@@ -53,7 +53,7 @@ Public Class frmConnectRemoteCtrl
                 tmrVisible.Enabled = True
 
             End If
-            ' Status 2 is set even when the firmware is incompatible, so Retry stops looping in
+            ' onLine is set even when the firmware is incompatible, so Retry stops looping in
             ' that case too.
             myStatus = onLineStatus.onLine
 
@@ -101,7 +101,6 @@ Public Class frmConnectRemoteCtrl
             myStatus = onLineStatus.offLine
             Log.logMsg(Log.MessageType.INFO, "CON: testHid exception [" & ex.Message & "].")
             CommonRCtrl.descrFW = ""
-            myStatus = onLineStatus.offLine
             Return False
         End Try
 
@@ -225,7 +224,7 @@ Public Class frmConnectRemoteCtrl
         ' bytesNr + 1 elements, and its last element stays zero.
         System.Array.Copy(bufferRX, 1, rxBuff, 0, bytesNr)
 
-        Return CType(rxBuff, Array)
+        Return rxBuff
 
     End Function
 
@@ -298,7 +297,7 @@ Public Class frmConnectRemoteCtrl
     End Sub
 
     Private Sub btnRetry_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRetry.Click
-        Dim retries As Integer = kaFCAccess
+        Dim retries As Integer = CONNECT_RETRIES
         btnRetry.Enabled = False
         btnContinue.Enabled = False
 

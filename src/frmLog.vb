@@ -11,8 +11,6 @@ Public Class frmLog
     Private frmX As Integer
     Private frmY As Integer
 
-    Private frameW As New DetectFramework
-
     ' --- Log Form ---
     Public Sub New()
 

@@ -5,7 +5,6 @@ Public Class frmMain
     Private Delegate Sub MarshalToForm(ByVal action As String, ByVal textToAdd As String)
 
     Public Const SWITCH_NUMBER As Integer = 7
-    Dim switchIndex As Integer = 1
     Public switchArray(SWITCH_NUMBER) As PictureBox
     Public switchLabel(SWITCH_NUMBER) As TextBox
     Dim switchInit As Boolean = False
@@ -65,7 +64,7 @@ Public Class frmMain
         For Each openForm As Form In Application.OpenForms
             openForm.Enabled = True
         Next
-        ' Status 2 means connected. Any other value leaves the panel offline until a device change
+        ' onLine means connected. Any other value leaves the panel offline until a device change
         ' in WndProc connects it.
         If frmConnectRemoteCtrl.status = onLineStatus.onLine Then
             setOnLineLed(onLineStatus.onLine)
@@ -367,7 +366,6 @@ Public Class frmMain
 
     Private Sub sendSwitchStatus()
         Dim mybuffer As String = ""
-        Dim idx As Integer = 1
         For Each row As PictureBox In switchArray
             If row.Tag = "OFF" Then
                 ' Each switch is prepended, so switch 0 is the last digit. Switch 0 ON and the
@@ -376,7 +374,6 @@ Public Class frmMain
             Else
                 mybuffer = "1" & mybuffer
             End If
-            idx += 1
         Next
         frmConnectRemoteCtrl.sendCMD(CMD_SendRelePosition & mybuffer & vbCr)
 
@@ -439,8 +436,7 @@ Public Class frmMain
     Public Sub MyMarshalToForm(ByVal action As String, ByVal textToDisplay As String)
 
         Dim m() As Object = New Object() {action, textToDisplay}
-        Dim del As MarshalToForm = Nothing
-        del = New MarshalToForm(AddressOf AccessForm)
+        Dim del As New MarshalToForm(AddressOf AccessForm)
 
         ' Invoke runs AccessForm on the form's thread and blocks the caller until it returns.
         Invoke(del, m)
