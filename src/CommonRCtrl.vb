@@ -9,7 +9,7 @@ Module CommonRCtrl
 
     Public Const VENDOR_ID As UShort = &H4D8 ' identificativo produttore, registrato su usb.org
     Public Const PRODUCT_ID As UShort = &HFE07 ' rev dell'applicazione
-    Public ProductID As Object = New Integer() {&HFE07} ' rev dell'applicazione
+    Public ProductID As Object = New Integer() {PRODUCT_ID} ' rev dell'applicazione
     Public Const STR_ID As String = "teltatix RCtrl" ' identificativo breve
     Public Const DESC_ID As String = "teltatix Remote Control" ' descrizione
     Public Const CURRENT_SW As String = "01.02" ' current software release
