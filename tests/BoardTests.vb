@@ -1,5 +1,5 @@
 ''' <summary>
-''' The jobs that need the board, with the board stand-in, and the rules under them, with a
+''' What the program does with the board, through the board stand-in, and the rules under it, with a
 ''' board that answers as each test says.
 ''' </summary>
 Public Class BoardTests

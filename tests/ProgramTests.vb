@@ -1,7 +1,7 @@
 Imports Microsoft.Win32
 
 ''' <summary>
-''' The jobs that need no board: start, naming a switch, the window's place, the debug log.
+''' What the program does with no board: start, naming a switch, the window's place, the debug log.
 ''' </summary>
 Public Class ProgramTests
 
