@@ -88,15 +88,15 @@ Class FakeBoard
             If got < 65 Then Continue Do
             got = 0
             Dim command As String = Text.Encoding.ASCII.GetString(report, 1, 64).Split(ChrW(13), ChrW(0))(0)
+            SyncLock Commands
+                Commands.Add(command)
+            End SyncLock
             Dim reply As String = answer(command)
             If reply IsNot Nothing Then
                 Dim output(64) As Byte
                 Text.Encoding.GetEncoding(28591).GetBytes(reply, 0, reply.Length, output, 1)
                 write(master, output, New IntPtr(65))
             End If
-            SyncLock Commands
-                Commands.Add(command)
-            End SyncLock
         Loop
     End Sub
 
